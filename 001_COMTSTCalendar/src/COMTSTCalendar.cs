@@ -241,9 +241,9 @@ namespace COMTSTCalendar
                     tl.ImageIndex = OFFSET_WHITE + day - 1;
                 }
 
-                // The button is inserted at position day - 1, which keeps the button index equal
-                // to the DateList key.
-                this.m_tbCalendar.Buttons.Insert(day - 1, tl);
+                // The days are appended in order, so the button index is day - 1, equal to the
+                // DateList key. Add, unlike Insert under Mono, attaches the button to the toolbar.
+                this.m_tbCalendar.Buttons.Add(tl);
 
                 var obj = new DateTime(year, month, day);
                 
