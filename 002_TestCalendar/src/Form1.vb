@@ -9,10 +9,10 @@ Public Class Form1
     End Sub
 
     Private Sub TsCalendar1_OnPushButton(ByVal sender As Object, ByVal e As COMTSTCalendar.ToolBarEventArgs) Handles TsCalendar1.OnPushButton
-
+        Me.Text = e.date.ToShortDateString()
     End Sub
 
     Private Sub TsCalendar2_OnPushButton(ByVal sender As Object, ByVal e As COMTSTCalendar.ToolBarEventArgs) Handles TsCalendar2.OnPushButton
-
+        Me.Text = e.date.ToShortDateString()
     End Sub
 End Class
