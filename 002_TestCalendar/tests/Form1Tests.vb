@@ -16,9 +16,10 @@ Public Class Form1Tests
                 Assert.Equal(Date.DaysInMonth(firstDay.Year, firstDay.Month), buttons.Count)
                 Assert.Equal(firstDay.DayOfWeek.ToString().Substring(0, 3), buttons(0).Text)
             Next
-            Dim lastButton As Integer = Strip(form, "TsCalendar1").Buttons.Count - 1
-            Assert.True(Strip(form, "TsCalendar1").Buttons(lastButton).Rectangle.Y > Strip(form, "TsCalendar1").Buttons(0).Rectangle.Y)
-            Assert.Equal(Strip(form, "TsCalendar2").Buttons(0).Rectangle.Y, Strip(form, "TsCalendar2").Buttons(lastButton).Rectangle.Y)
+            Dim wrapped As ToolBar.ToolBarButtonCollection = Strip(form, "TsCalendar1").Buttons
+            Dim oneRow As ToolBar.ToolBarButtonCollection = Strip(form, "TsCalendar2").Buttons
+            Assert.True(wrapped(wrapped.Count - 1).Rectangle.Y > wrapped(0).Rectangle.Y)
+            Assert.Equal(oneRow(0).Rectangle.Y, oneRow(oneRow.Count - 1).Rectangle.Y)
         End Using
     End Sub
 
