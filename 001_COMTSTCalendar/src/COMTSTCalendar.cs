@@ -398,7 +398,7 @@ namespace COMTSTCalendar
                 if ((IsHighAutorized(dt) == true) || IsAutorizied(dt))
                     iRet = OFFSET_GREEN;
                 else
-                    iRet = 0;
+                    iRet = OFFSET_YELLOW;
             }
             else
             {
@@ -447,7 +447,7 @@ namespace COMTSTCalendar
         }
         /// <summary>
         /// The button index comes from the date stored for day - 1. That date's day equals day, so
-        /// the image for day d is 31 + d - 1.
+        /// the image for day d is OFFSET_GREEN + d - 1.
         /// </summary>
         public void SetAuthImage(DateTime dt)
         {
@@ -459,8 +459,7 @@ namespace COMTSTCalendar
         {
             int day = dt.Day;
             DateTime dtTemp = Convert.ToDateTime(DateList.GetByIndex(day - 1));
-            // With no block offset added, the index points into the yellow block starting at 0.
-            m_tbCalendar.Buttons[dtTemp.Day - 1].ImageIndex = day - 1;
+            m_tbCalendar.Buttons[dtTemp.Day - 1].ImageIndex = OFFSET_YELLOW + day - 1;
         }
     }
 
