@@ -225,10 +225,8 @@ namespace COMTSTCalendar
                     tl.Text = "Sun";
 
                 DateTime dttemp;
-                String strDescription;
 
                 dttemp = new DateTime(year, month, day);
-                strDescription = String.Empty;
 
                 // Weekends start red and weekdays white. CheckTS and the holiday lookup are not
                 // called here, so this is the only colouring SetToolBar applies.
@@ -245,9 +243,7 @@ namespace COMTSTCalendar
                 // DateList key. Add, unlike Insert under Mono, attaches the button to the toolbar.
                 this.m_tbCalendar.Buttons.Add(tl);
 
-                var obj = new DateTime(year, month, day);
-                
-                DateList.Add((day - 1), obj);
+                DateList.Add(day - 1, dttemp);
             }
         }
 
