@@ -275,18 +275,18 @@ namespace COMTSTCalendar
 				}
 			}
 
-			// Finds the one pushed button. If none is pushed, square stays 0 and the first day of
-			// the month is reported.
-			int square=0;
+			// Finds the one pushed button. If none is pushed, pushedIndex stays 0 and the first day
+			// of the month is reported.
+			int pushedIndex=0;
 			for(int i=0;i<this.m_tbCalendar.Buttons.Count;i++)
 			{
 				if(m_tbCalendar.Buttons[i].Pushed)
-					square=i;
+					pushedIndex=i;
 			}
 			
 			if (OnPushButton != null)
 				OnPushButton(this, new ToolBarEventArgs(e, 
-                    Convert.ToDateTime(DateList.GetByIndex(square))));
+                    Convert.ToDateTime(DateList.GetByIndex(pushedIndex))));
 		}
 
         /// <summary>
